@@ -50,6 +50,10 @@ Public Class Setup_Form
     Private Sub Cmd_Exit_Click(sender As Object, e As EventArgs) Handles Cmd_Exit.Click
         End
     End Sub
+    Private Sub Restart()
+        'Start the installer afresh so the user can try again
+        Application.Restart()
+    End Sub
     Private Sub Cmd_Uninstall_Click(sender As Object, e As EventArgs) Handles Cmd_Uninstall.Click
         If Integration_Option.Checked Then
             If Not Integration_Uninstall_Worker.IsBusy() Then
