@@ -76,6 +76,14 @@ Public Class Setup_Form_Tests
         Form.Dispose()
     End Sub
 
+    'Installs the product, then uninstalls it in a new window, as after a restart
+    Private Sub Install_Then_Uninstall(Product As String)
+        Install(Product)
+        Dim Form = Start()
+        Choose(Form, Product)
+        Click(Form, Form.Cmd_Uninstall)
+    End Sub
+
     Private Shared Function Current_Program(Product As String) As String
         Return Path.Combine(PelbeVex_Folder, Product, "Current", Product & ".exe")
     End Function
@@ -137,10 +145,7 @@ Public Class Setup_Form_Tests
 
     <Fact>
     Public Sub Uninstall_Console()
-        Install("PelbeVex Console")
-        Dim Form = Start()
-        Choose(Form, "PelbeVex Console")
-        Click(Form, Form.Cmd_Uninstall)
+        Install_Then_Uninstall("PelbeVex Console")
         Assert.Contains("Uninstalling Pelbevex Console", Shown)
         Assert.False(Directory.Exists(Path.GetDirectoryName(Current_Program("PelbeVex Console"))))
         Assert.True(File.Exists(Path.Combine(PelbeVex_Folder, "PelbeVex Console", $"ver-{Console_Manifest.Version}", "PelbeVex Console.exe")))
@@ -151,10 +156,7 @@ Public Class Setup_Form_Tests
 
     <Fact>
     Public Sub Uninstall_Integration()
-        Install("PelbeVex Integration")
-        Dim Form = Start()
-        Choose(Form, "PelbeVex Integration")
-        Click(Form, Form.Cmd_Uninstall)
+        Install_Then_Uninstall("PelbeVex Integration")
         Assert.False(Directory.Exists(Path.GetDirectoryName(Current_Program("PelbeVex Integration"))))
         Assert.False(File.Exists(Path.Combine(Desktop_Folder, "PelbeVex Integration.lnk")))
     End Sub
