@@ -109,6 +109,7 @@ Public Class Setup_Form
             If Directory.Exists(Version_Folder) Then Directory.Delete(Version_Folder, True)
             'Extract the zip file to the version folder
             ZipFile.ExtractToDirectory(Software_File, Version_Folder)
+            File.Delete(Software_File)
             'Delete any current symlink to any other code version
             If Directory.Exists(App_Current_Folder) Then Directory.Delete(App_Current_Folder)
             'Create the new symlink - using cmd because symlinks created via power-shell or IO.File.CreateSymbolicLink are not recognised as shortcuts
@@ -213,6 +214,7 @@ Public Class Setup_Form
             If Directory.Exists(Version_Folder) Then Directory.Delete(Version_Folder, True)
             'Extract the zip file to the version folder
             ZipFile.ExtractToDirectory(Software_File, Version_Folder)
+            File.Delete(Software_File)
             'Delete any current symlink to any other code version
             If Directory.Exists(App_Current_Folder) Then Directory.Delete(App_Current_Folder)
             'Create the new symlink - using cmd because symlinks created via power-shell or IO.File.CreateSymbolicLink are not recognised as shortcuts
