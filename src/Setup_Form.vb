@@ -263,7 +263,7 @@ Public Class Setup_Form
     End Sub
     Private Sub Console_Uninstall_Worker_DoWork(sender As Object, e As DoWorkEventArgs) Handles Console_Uninstall_Worker.DoWork
         'Uninstall Pelbevex Console
-        Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Console\Current")
+        Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Console")
         Message = "Uninstalling Pelbevex Console"
         Thread.Sleep(2000)
         Try
@@ -298,7 +298,7 @@ Public Class Setup_Form
     End Sub
     Private Sub Integration_Uninstall_Worker_DoWork(sender As Object, e As DoWorkEventArgs) Handles Integration_Uninstall_Worker.DoWork
         'Uninstall Pelbevex Integration
-        Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Integration\Current")
+        Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Integration")
         Message = "Uninstalling Pelbevex Integration"
         Thread.Sleep(2000)
         Try

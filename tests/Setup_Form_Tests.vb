@@ -148,7 +148,7 @@ Public Class Setup_Form_Tests
         Install_Then_Uninstall("PelbeVex Console")
         Assert.Contains("Uninstalling Pelbevex Console", Shown)
         Assert.False(Directory.Exists(Path.GetDirectoryName(Current_Program("PelbeVex Console"))))
-        Assert.True(File.Exists(Path.Combine(PelbeVex_Folder, "PelbeVex Console", $"ver-{Console_Manifest.Version}", "PelbeVex Console.exe")))
+        Assert.False(File.Exists(Path.Combine(PelbeVex_Folder, "PelbeVex Console", $"ver-{Console_Manifest.Version}", "PelbeVex Console.exe")))
         Assert.False(File.Exists(Path.Combine(Desktop_Folder, "PelbeVex Console.lnk")))
         Assert.Equal("", Registry.CurrentUser.OpenSubKey("Software\Classes\.cwf").GetValue("", ""))
         Assert.Null(Registry.CurrentUser.OpenSubKey("Software\Classes\PelbeVex.File"))
