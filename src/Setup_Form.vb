@@ -90,7 +90,6 @@ Public Class Setup_Form
         Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Integration")
         Dim App_Current_Folder As String = Path.Combine(App_Folder, "Current")
         Dim Version_Folder As String = Path.Combine(App_Folder, $"ver-{Integration_Manifest.Version}")
-        Dim App_File As String = Path.Combine(Version_Folder, $"PelbeVex Integration.exe")
         Try
             Directory.CreateDirectory(App_Folder)
             'Download the integration software
@@ -195,7 +194,6 @@ Public Class Setup_Form
         Dim App_Folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "PelbeVex\PelbeVex Console")
         Dim App_Current_Folder As String = Path.Combine(App_Folder, "Current")
         Dim Version_Folder As String = Path.Combine(App_Folder, $"ver-{Console_Manifest.Version}")
-        Dim App_File As String = Path.Combine(Version_Folder, $"PelbeVex Console.exe")
         Try
             Directory.CreateDirectory(App_Folder)
             'Download the console software
