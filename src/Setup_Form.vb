@@ -96,7 +96,7 @@ Public Class Setup_Form
             Dim Software_File As String = Path.Combine(Path.GetTempPath(), $"ver-{Integration_Manifest.Version}.zip")
             Async_Download(Integration_Manifest.Package_Url, Software_File)
             While Async_Busy = True
-                Message = $"Installing PelbeVex Integration - {Async_Progress.ToString}%"
+                Message = $"Installing PelbeVex Integration - {Async_Progress}%"
                 Application.DoEvents()
             End While
             If Async_Error = True Then
@@ -122,8 +122,8 @@ Public Class Setup_Form
             'Create the desktop shortcut
             Dim Desktop_Path = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "PelbeVex Integration.lnk")
             Dim Shortcut As IWshRuntimeLibrary.IWshShortcut = New IWshRuntimeLibrary.WshShell().CreateShortcut(Desktop_Path)
-            Shortcut.TargetPath = $"C:\ProgramData\PelbeVex\PelbeVex Integration\Current\PelbeVex Integration.exe"
-            Shortcut.WorkingDirectory = $"C:\ProgramData\PelbeVex\PelbeVex Integration"
+            Shortcut.TargetPath = "C:\ProgramData\PelbeVex\PelbeVex Integration\Current\PelbeVex Integration.exe"
+            Shortcut.WorkingDirectory = "C:\ProgramData\PelbeVex\PelbeVex Integration"
             Shortcut.Description = "PelbeVex Integration"
             Shortcut.Save()
         Catch ex As Exception
@@ -200,7 +200,7 @@ Public Class Setup_Form
             Dim Software_File As String = Path.Combine(Path.GetTempPath(), $"ver-{Console_Manifest.Version}.zip")
             Async_Download(Console_Manifest.Package_Url, Software_File)
             While Async_Busy = True
-                Message = $"Installing PelbeVex Console - {Async_Progress.ToString}%"
+                Message = $"Installing PelbeVex Console - {Async_Progress}%"
                 Application.DoEvents()
             End While
             If Async_Error = True Then
@@ -226,8 +226,8 @@ Public Class Setup_Form
             'Create the desktop shortcut
             Dim Desktop_Path = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory), "PelbeVex Console.lnk")
             Dim Shortcut As IWshRuntimeLibrary.IWshShortcut = New IWshRuntimeLibrary.WshShell().CreateShortcut(Desktop_Path)
-            Shortcut.TargetPath = $"C:\ProgramData\PelbeVex\PelbeVex Console\Current\PelbeVex Console.exe"
-            Shortcut.WorkingDirectory = $"C:\ProgramData\PelbeVex\PelbeVex Console"
+            Shortcut.TargetPath = "C:\ProgramData\PelbeVex\PelbeVex Console\Current\PelbeVex Console.exe"
+            Shortcut.WorkingDirectory = "C:\ProgramData\PelbeVex\PelbeVex Console"
             Shortcut.Description = "PelbeVex Console"
             Shortcut.Save()
             '***************************************************************************************************************
